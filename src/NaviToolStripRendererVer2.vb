@@ -38,4 +38,13 @@ Partial Public Class NaviToolStripRendererVer2 : Inherits ToolStripProfessionalR
         RedrawTabOutline(e.ToolStrip, e.Graphics)
     End Sub
 
+    ''' <summary>
+    ''' Draws the bottom line, open under the active tab, and the outline with straight sides of
+    ''' every tab while FullyTabbed, else of the active tab alone.
+    ''' </summary>
+    Private Sub RedrawTabOutline(ByVal ts As ToolStrip, ByVal g As Graphics)
+        DrawTabOutline(ts, g, If(FullyTabbed, CType(ts.Items, IEnumerable), New ToolStripItem() {ActiveTab}), ActiveTab, 0, TabRounding,
+                       TabOutlinePen, TabOutlineEraserPen, Nothing, ActiveTabBoundsLeft, ActiveTabBoundsRight)
+    End Sub
+
 End Class

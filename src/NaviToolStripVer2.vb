@@ -126,6 +126,7 @@ Public Class NaviToolStripVer2
         NonTabsCumWidth += (Me.Padding.Left + Me.Padding.Right + 26)
         thresholdWidth = TabsCumWidth + NonTabsCumWidth - 26
 
+        Me.UpdateRendererParams()
         Me.UpdateTabLayout()
         MyBase.OnCreateControl()
 
@@ -199,6 +200,7 @@ Public Class NaviToolStripVer2
             Me.ActiveTabWidth = .Width
 
         End With
+        Me.MyRenderer.ActiveTab = ActBtn
 
         Me.UpdateTabLayout()
         Me.Refresh()

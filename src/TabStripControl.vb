@@ -178,4 +178,15 @@ Partial Public Class TabStripControl
         Me.ScrollActiveTabToView()
     End Sub
 
+    ''' <summary>
+    ''' Panel1 shows beside the last tab: it gets the tabs' gradient and their DarkGray bottom line.
+    ''' </summary>
+    Private Sub Panel1_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
+        Dim r As Rectangle = Me.Panel1.ClientRectangle
+        Using b As New Drawing2D.LinearGradientBrush(r, Me.BackColorTop, Me.BackColorBottom, Drawing2D.LinearGradientMode.Vertical)
+            e.Graphics.FillRectangle(b, r)
+        End Using
+        e.Graphics.DrawLine(Pens.DarkGray, 0, r.Bottom - 1, r.Right - 1, r.Bottom - 1)
+    End Sub
+
 End Class

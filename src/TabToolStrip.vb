@@ -151,6 +151,7 @@ Public Class TabToolStrip
     ''' </summary>
     ''' <remarks>allow tabs to: Close, be Renamed, Reordered, AutoActivate</remarks>
     Public Sub New()
+        MyBase.New()
         ' Len of Nothing is 0, so the culture changes only when a name longer than one character
         ' is set. The change applies to the whole calling thread, not just this control.
         If Len(BizCtrlsUILang) > 1 Then Threading.Thread.CurrentThread.CurrentUICulture = New CultureInfo(BizCtrlsUILang)

@@ -149,6 +149,7 @@ Public Class TabToolStripOld
     ''' string of one character or less leaves it unchanged.
     ''' </summary>
     Sub New()
+        MyBase.New()
         If Len(BizCtrlsUILang) > 1 Then Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo(BizCtrlsUILang)
         Me.GripStyle = ToolStripGripStyle.Hidden
         Me.CanOverflow = False
@@ -459,6 +460,7 @@ Public Class TabToolStripOld
         If CInt(ActiveItem.Tag) < 1 OrElse CInt(ActiveItem.Tag) > 2 Then Exit Sub
         Dim tabA As ToolStripButton = ActiveItem
         ActiveTab = ActiveItem
+        MyRenderer.ActiveTab = ActiveItem
 
         Dim t As ToolStripItem
         For Each t In Me.Items

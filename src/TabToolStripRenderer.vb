@@ -56,4 +56,12 @@ Partial Public Class TabToolStripRenderer
 	Protected Overloads Overrides Sub OnRenderOverflowButtonBackground(e As ToolStripItemRenderEventArgs)
 		MyBase.OnRenderOverflowButtonBackground(e)
 	End Sub
+
+	''' <summary>
+	''' Draws the bottom line, open under the active tab, and the active tab's outline and close glyph.
+	''' </summary>
+	Private Sub RedrawTabOutline(ByVal ts As ToolStrip, ByVal g As Graphics)
+		DrawTabOutline(ts, g, New ToolStripItem() {ActiveTab}, ActiveTab, TabSlope, TabRounding, TabOutlinePen, TabOutlineEraserPen,
+					   If(TabCloseBtnActive, ButtonSelOutlinePen, TabOutlinePen), ActiveTabBoundsLeft, ActiveTabBoundsRight)
+	End Sub
 End Class

@@ -56,4 +56,12 @@ Partial Public Class TabToolStripRendererOld
     End Sub
 
 
+    ''' <summary>
+    ''' Draws the bottom line, open under the active tab, and the active tab's outline and close glyph.
+    ''' </summary>
+    Private Sub RedrawTabOutline(ByVal ts As ToolStrip, ByVal g As Graphics)
+        DrawTabOutline(ts, g, New ToolStripItem() {ActiveTab}, ActiveTab, TabSlope, TabRounding, TabOutlinePen, TabOutlineEraserPen,
+                       If(TabCloseBtnActive, ButtonSelOutlinePen, TabOutlinePen), ActiveTabBoundsLeft, ActiveTabBoundsRight)
+    End Sub
+
 End Class

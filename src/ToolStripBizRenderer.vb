@@ -231,4 +231,37 @@ Partial Public Class ToolStripBizRenderer
     Protected Overrides Sub OnRenderOverflowButtonBackground(ByVal e As ToolStripItemRenderEventArgs)
         MyBase.OnRenderOverflowButtonBackground(e)
     End Sub
+
+    ''' <summary>
+    ''' Sets, for e.Item, the fields that PaintItem reads: the item by its kind, its bounds, its
+    ''' Style and its outline, with the outlines of both halves of a split button.
+    ''' </summary>
+    Private Sub PrepareOutlineDefinition(ByVal e As ToolStripItemRenderEventArgs)
+        g = e.Graphics
+        ts = e.ToolStrip
+        tsi = e.Item
+        btn = TryCast(tsi, ToolStripButton)
+        ddbtn = TryCast(tsi, ToolStripDropDownButton)
+        splitbtn = TryCast(tsi, ToolStripSplitButton)
+        bounds = New Rectangle(Point.Empty, tsi.Size)
+        If splitbtn IsNot Nothing Then
+            Style = "splitStandard"
+            p1 = RoundedOutline(splitbtn.ButtonBounds, TabRounding, Style)
+            p2 = RoundedOutline(splitbtn.DropDownButtonBounds, TabRounding, Style)
+        ElseIf ddbtn IsNot Nothing Then
+            Style = If(Equals(tsi.Tag, "ddTabStyle"), "ddTabStyle", "ddStandard")
+        Else
+            ' A String Tag such as "L", "M" or "R" marks a button of a segmented group.
+            Style = If(TypeOf tsi.Tag Is String, CStr(tsi.Tag), String.Empty)
+        End If
+        points = RoundedOutline(bounds, TabRounding, Style)
+    End Sub
+
+    ''' <summary>
+    ''' Draws the down arrow centred in the split button's drop-down part.
+    ''' </summary>
+    Private Sub PaintSplitArrow(ByVal e As ToolStripItemRenderEventArgs)
+        Dim sb As ToolStripSplitButton = DirectCast(e.Item, ToolStripSplitButton)
+        DrawArrow(New ToolStripArrowRenderEventArgs(e.Graphics, sb, sb.DropDownButtonBounds, sb.ForeColor, ArrowDirection.Down))
+    End Sub
 End Class

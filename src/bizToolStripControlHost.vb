@@ -112,4 +112,23 @@ Partial Public Class bizToolStripControlHost
         PaintMe(e)
     End Sub
 
+
+    ''' <summary>
+    ''' Paints the frame around the hosted child: a vertical gradient inside an outline with
+    ''' rounded corners, in the selected colours while hovered or checked.
+    ''' </summary>
+    Private Sub PaintMe(ByVal e As PaintEventArgs)
+        g = e.Graphics
+        border = New Rectangle(IntOffset, IntOffset, Me.Width - 2 * IntOffset, Me.Height - 2 * IntOffset)
+        points = RoundedOutline(border, TabRounding)
+        Dim sel As Boolean = HostSelected OrElse Checked
+        TopColor0 = If(sel, SelBackColorTop, BackColorTop)
+        BottomColor1 = If(sel, SelBackColorBottom, BackColorBottom)
+        Using b As New LinearGradientBrush(border, TopColor0, BottomColor1, LinearGradientMode.Vertical)
+            g.FillPolygon(b, points)
+        End Using
+        Using p As New Pen(If(sel, SelBorderColor, BorderColor))
+            g.DrawLines(p, points)
+        End Using
+    End Sub
 End Class

@@ -29,4 +29,19 @@ Partial Public Class xRichTextBox
     Public Property BorderColor As System.Drawing.Color = Color.Gainsboro
     Public Property BackColorTop As System.Drawing.Color = Color.WhiteSmoke
     Public Property BackColorBottom As System.Drawing.Color = Color.WhiteSmoke
+    ''' <summary>
+    ''' Fills the client area with the BackColorTop to BackColorBottom gradient and frames it in
+    ''' BorderColor, the border that BorderStyle None leaves out.
+    ''' </summary>
+    Private Sub PaintMe(ByVal g As Graphics, ByVal clip As Rectangle)
+        Dim r As Rectangle = Me.ClientRectangle
+        Using b As New Drawing2D.LinearGradientBrush(r, BackColorTop, BackColorBottom, Drawing2D.LinearGradientMode.Vertical)
+            g.FillRectangle(b, r)
+        End Using
+        ' The fill covers what the base control drew, so the text is drawn again over it.
+        TextRenderer.DrawText(g, Me.Text, Me.Font, r, Me.ForeColor, TextFormatFlags.WordBreak Or TextFormatFlags.TextBoxControl)
+        Using p As New Pen(BorderColor)
+            g.DrawRectangle(p, 0, 0, r.Width - 1, r.Height - 1)
+        End Using
+    End Sub
 End Class
