@@ -208,6 +208,8 @@ Public Class xTabControl
         If Ix = -1 OrElse TabTextEditMode Then Exit Sub
         Dim seltab As Boolean
         If Ix > TabPages.Count - 1 Then Exit Sub
+        ' Cleared first, or OnSelecting would cancel the selection of the neighbour below.
+        TabCloseMode = -1
         With Me
             ' Pages closed here must be xTabPage, or DirectCast throws.
             Dim pg As xTabPage = DirectCast(.TabPages.Item(Ix), xTabPage)
@@ -220,7 +222,6 @@ Public Class xTabControl
                 If .TabPages.Count > 0 Then .SelectedIndex = Ix
             End If
         End With
-        TabCloseMode = -1
     End Sub
 
     Private Sub MoveTabLeft()
