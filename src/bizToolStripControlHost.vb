@@ -112,7 +112,6 @@ Partial Public Class bizToolStripControlHost
         PaintMe(e)
     End Sub
 
-
     ''' <summary>
     ''' Paints the frame around the hosted child: a vertical gradient inside an outline with
     ''' rounded corners, in the selected colours while hovered or checked.
