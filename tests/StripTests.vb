@@ -50,8 +50,8 @@ Public Class StripTests
         Dim strip As New ToolStrip
         Dim host As New SearchBoxToolStripControlHost("Search here")
         strip.Items.Add(host)
-        Using f = ShowInForm(strip)
-            Dim sb As SearchBoxToolStrip = host.SearchBoxToolStrip
+        ' Under Mono the host leaves its strip undisposed, and a text box finalized at unload fails the run.
+        Using f = ShowInForm(strip), sb As SearchBoxToolStrip = host.SearchBoxToolStrip
             Assert.Equal("Search here", sb.SearchBox.Text)
             Assert.Equal(Color.Gray, sb.SearchBox.ForeColor)
             Assert.True(sb.SearchBox.Font.Italic)

@@ -129,12 +129,14 @@ Public Class TextTests
         Try
             For Each lang In {Nothing, "d"}
                 myCommon.BizCtrlsUILang = lang
-                Dim unchanged As New SearchBoxToolStrip
-                Assert.Equal(before, Thread.CurrentThread.CurrentUICulture)
+                Using unchanged As New SearchBoxToolStrip
+                    Assert.Equal(before, Thread.CurrentThread.CurrentUICulture)
+                End Using
             Next
             myCommon.BizCtrlsUILang = "de"
-            Dim german As New SearchBoxToolStrip
-            Assert.Equal("de", Thread.CurrentThread.CurrentUICulture.Name)
+            Using german As New SearchBoxToolStrip
+                Assert.Equal("de", Thread.CurrentThread.CurrentUICulture.Name)
+            End Using
         Finally
             myCommon.BizCtrlsUILang = Nothing
             Thread.CurrentThread.CurrentUICulture = before
