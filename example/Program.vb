@@ -53,6 +53,10 @@ Module Program
         tabControl.TabPages.Add(New xTabPage With {.Text = "Stock", .Description1 = "Stock", .Description2 = "Items in stock"})
 
         form.Controls.AddRange({tabStrip, oldTabs, navi, hosts, buttons, section, dropDown, textBox, richTextBox, tabControl})
+        ' Mono validates hidden controls too when a form closes, and the empty rename boxes would refuse it.
+        For Each renameBox In {tabStrip.Tabs.EditBox, oldTabs.EditBox, tabControl.xtbRepID}
+            renameBox.CausesValidation = False
+        Next
         Application.Run(form)
     End Sub
 End Module
