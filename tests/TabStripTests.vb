@@ -237,18 +237,19 @@ Public Class TabStripTests
             old.AddNewTab("Tab " & i)
         Next
         Using f = ShowInForm(old)
+            Dim HiddenCount = Function() old.Items.Cast(Of ToolStripItem).Count(Function(t) Not t.Available)
             Dim first As ToolStripItem = old.GetTabFromZeroBasedIndex(0)
             old.ScrollToNext()
             Assert.False(first.Available)
             old.ScrollToEnd()
             Assert.Equal(ToolStripItemPlacement.Main, old.Items(old.Items.Count - 1).Placement)
-            Dim hidden As Integer = old.Items.Cast(Of ToolStripItem).Count(Function(t) Not t.Available)
+            Dim hidden As Integer = HiddenCount()
             old.ScrollToNext()
-            Assert.Equal(hidden, old.Items.Cast(Of ToolStripItem).Count(Function(t) Not t.Available))
+            Assert.Equal(hidden, HiddenCount())
             old.ScrollToPrevious()
-            Assert.Equal(hidden - 1, old.Items.Cast(Of ToolStripItem).Count(Function(t) Not t.Available))
+            Assert.Equal(hidden - 1, HiddenCount())
             old.ScrollToBeginning()
-            Assert.True(old.Items.Cast(Of ToolStripItem).All(Function(t) t.Available))
+            Assert.Equal(0, HiddenCount())
         End Using
     End Sub
 End Class
