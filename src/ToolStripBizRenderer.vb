@@ -246,8 +246,8 @@ Partial Public Class ToolStripBizRenderer
         bounds = New Rectangle(Point.Empty, tsi.Size)
         If splitbtn IsNot Nothing Then
             Style = "splitStandard"
-            p1 = RoundedOutline(splitbtn.ButtonBounds, TabRounding, Style)
-            p2 = RoundedOutline(splitbtn.DropDownButtonBounds, TabRounding, Style)
+            p1 = RoundedOutline(SplitButtonPart(splitbtn, False), TabRounding, Style)
+            p2 = RoundedOutline(SplitButtonPart(splitbtn, True), TabRounding, Style)
         ElseIf ddbtn IsNot Nothing Then
             Style = If(Equals(tsi.Tag, "ddTabStyle"), "ddTabStyle", "ddStandard")
         Else
@@ -262,6 +262,16 @@ Partial Public Class ToolStripBizRenderer
     ''' </summary>
     Private Sub PaintSplitArrow(ByVal e As ToolStripItemRenderEventArgs)
         Dim sb As ToolStripSplitButton = DirectCast(e.Item, ToolStripSplitButton)
-        DrawArrow(New ToolStripArrowRenderEventArgs(e.Graphics, sb, sb.DropDownButtonBounds, sb.ForeColor, ArrowDirection.Down))
+        DrawArrow(New ToolStripArrowRenderEventArgs(e.Graphics, sb, SplitButtonPart(sb, True), sb.ForeColor, ArrowDirection.Down))
     End Sub
+
+    ''' <summary>
+    ''' The button part, or the drop-down part (its last DropDownButtonWidth pixels), of a split
+    ''' button in the item's own coordinates, where a renderer paints; Mono gives ButtonBounds and
+    ''' DropDownButtonBounds in the strip's.
+    ''' </summary>
+    Private Function SplitButtonPart(ByVal sb As ToolStripSplitButton, ByVal dropDown As Boolean) As Rectangle
+        Dim x As Integer = sb.Width - sb.DropDownButtonWidth
+        Return If(dropDown, New Rectangle(x, 0, sb.DropDownButtonWidth, sb.Height), New Rectangle(0, 0, x, sb.Height))
+    End Function
 End Class

@@ -75,14 +75,17 @@ Public Class PaintingTests
     End Sub
 
     <Fact>
-    Sub ToolStripBizRendererDrawsSplitArrowWhileSplitButtonIsSelected()
+    Sub ToolStripBizRendererOutlinesSplitButtonHalvesAndDrawsArrowWhileSelected()
         Dim strip As New ToolStrip With {.Renderer = New ToolStripBizRenderer}
         Dim split As New ToolStripSplitButton("Split") With {.ForeColor = Color.Red}
+        strip.Items.Add(New ToolStripButton("Before"))
         strip.Items.Add(split)
         Using f = ShowInForm(strip)
             split.Select()
-            Dim arrow As Rectangle = split.DropDownButtonBounds
-            arrow.Offset(split.Bounds.Location)
+            ' The two halves in the item's own coordinates, moved to the item's place in the strip.
+            Dim dd As Integer = split.DropDownButtonWidth
+            Dim button As New Rectangle(split.Bounds.Left, split.Bounds.Top, split.Width - dd, split.Height)
+            Dim arrow As New Rectangle(split.Bounds.Right - dd, split.Bounds.Top, dd, split.Height)
             Dim bmp = Snapshot(strip)
             Dim red As Integer = 0
             For x = arrow.Left To arrow.Right - 1
@@ -91,7 +94,10 @@ Public Class PaintingTests
                 Next
             Next
             Assert.InRange(red, 3, 40)
+            Assert.True(SameColor(Color.Orange, bmp.GetPixel(button.Left, button.Top + button.Height \ 2)))
+            Assert.True(SameColor(Color.Orange, bmp.GetPixel(button.Left + button.Width \ 2, button.Top)))
             Assert.True(SameColor(Color.Orange, bmp.GetPixel(arrow.Left + arrow.Width \ 2, arrow.Top)))
+            Assert.True(SameColor(Color.Orange, bmp.GetPixel(arrow.Right - 1, arrow.Top + arrow.Height \ 2)))
         End Using
     End Sub
 
