@@ -211,14 +211,14 @@ Public Class DropDownToolStrip
         ' Clicking the current selection again only collapses, and no event is raised.
         If activeTsb.Checked Then
             'This item is already selected, Toggle is handled by tsbtnHeader
-            tsbtnHeader.Checked = False
+            If tsbtnHeader IsNot Nothing Then tsbtnHeader.Checked = False
         Else
             For Each item As ToolStripItem In Me.Items
                 If TypeOf item Is ToolStripButton AndAlso item IsNot ActiveItem AndAlso item IsNot tsbtnHeader Then
                     'Deactivate item
                     With CType(item, ToolStripButton)
                         .Checked = False
-                        .Font = New Font(.Font, FontStyle.Regular)
+                        If .Font.Bold Then .Font = New Font(.Font, FontStyle.Regular)
                     End With
                 End If
             Next
@@ -227,8 +227,8 @@ Public Class DropDownToolStrip
                 .Checked = True
                 .Font = New Font(.Font, FontStyle.Bold)
             End With
-            ' With AutoCollapse off, the header text stays and the strip remains open.
-            If AutoCollapse Then
+            ' With AutoCollapse off, or with no header, the strip stays open and keeps its header text.
+            If AutoCollapse AndAlso tsbtnHeader IsNot Nothing Then
                 'Update header, collapses
                 tsbtnHeader.Checked = False
                 tsbtnHeader.Text = activeTsb.Text

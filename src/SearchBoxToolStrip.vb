@@ -105,7 +105,7 @@ Public Class SearchBoxToolStrip
                 .Font = New Font(Font, FontStyle.Italic)
                 .ForeColor = Color.Gray
             Else
-                .Font = New Font(.Font, FontStyle.Regular)
+                If .Font.Italic Then .Font = New Font(.Font, FontStyle.Regular)
                 .ForeColor = SystemColors.ControlText
             End If
         End With

@@ -101,6 +101,8 @@ Public Class SectionToolStrip
 
     Private Sub CollapseExpand()
         If myCommon.BizCtrlsUC <> 19653472 Then Exit Sub
+        ' No header button means there is nothing to toggle.
+        If tsbtnHeader Is Nothing Then Exit Sub
         If tsbtnHeader.Checked Then
             expandingYN = True
         Else

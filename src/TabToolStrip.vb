@@ -230,6 +230,9 @@ Public Class TabToolStrip
                     Me.ActiveTab = Nothing
                 End If
 
+            Else
+                ' A closed tab on the left moves the active tab, so its index follows.
+                Me.ActiveIndex = Me.Items.IndexOf(Me.ActiveTab)
             End If
         End If
     End Sub
@@ -337,9 +340,9 @@ Public Class TabToolStrip
                     If frm IsNot Nothing Then frm.Validate()    'do this to trigger & update the Rename EditBox
                 End If
 
-                ' TabCloseBtnActive is only true while the cursor hovers the close glyph of the
-                ' selected tab. That hover is set in OnMouseMove.
-                If TabCloseBtnActive AndAlso Me.AllowTabClose AndAlso Not EditBox.Visible Then
+                ' OnMouseMove sets TabCloseBtnActive while the cursor hovers the close glyph of the
+                ' selected tab. It stays set when the pointer leaves from there, so only a tab closes.
+                If TabCloseBtnActive AndAlso Me.AllowTabClose AndAlso Not EditBox.Visible AndAlso IsNumeric(tsi.Tag) AndAlso CInt(tsi.Tag) > 0 AndAlso CInt(tsi.Tag) < 3 Then
                     RemoveTab(tsi)
                 ElseIf Not EditBox.Visible AndAlso Not CObj(tsi) Is CObj(Me.ActiveTab) AndAlso IsNumeric(tsi.Tag) AndAlso CInt(tsi.Tag) > 0 AndAlso CInt(tsi.Tag) < 3 Then 'only tags 1 and 2 are tabs, so block other toolbar buttons
 

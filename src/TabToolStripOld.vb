@@ -432,8 +432,9 @@ Public Class TabToolStripOld
                             If f IsNot Nothing Then f.Validate()
                         End If
                         ' Closing happens only while the pointer is over the close glyph, which
-                        ' OnMouseMove tracks, and never while a rename is open.
-                        If Me.TabCloseBtnActive AndAlso Me.AllowTabClose AndAlso Not Me.EditBox.Visible Then
+                        ' OnMouseMove tracks, and never while a rename is open. The flag stays set
+                        ' when the pointer leaves from the glyph, so only a tab closes.
+                        If Me.TabCloseBtnActive AndAlso Me.AllowTabClose AndAlso Not Me.EditBox.Visible AndAlso IsNumeric(.Tag) AndAlso CInt(.Tag) > 0 AndAlso CInt(.Tag) < 3 Then
                             RemoveTab(t)
                         ElseIf Not Me.EditBox.Visible AndAlso t IsNot ActiveTab AndAlso IsNumeric(.Tag) AndAlso CInt(.Tag) > 0 AndAlso CInt(.Tag) < 3 Then
                             Dim ea As New TabCancelEventArgs(t)
@@ -517,15 +518,18 @@ Public Class TabToolStripOld
     End Sub
 
     ''' <summary>
-    ''' Runs on each timer tick and hides one leading tab per tick until the active tab reaches Main
-    ''' placement. It stops when there is no active tab, or when the tab is wider than the strip
-    ''' minus 200 pixels, so the timer does not keep hiding tabs for a tab that would not fit.
+    ''' Runs on each timer tick and hides one leading tab per tick, or shows one again while the
+    ''' active tab is hidden, until the active tab reaches Main placement. It stops when there is
+    ''' no active tab, or when the tab is wider than the strip minus 200 pixels, so the timer does
+    ''' not keep hiding tabs for a tab that would not fit.
     ''' </summary>
     Private Sub IncrementalScrollActiveTabToView()
         Dim atb As ToolStripButton = GetActiveTabButton()
         If atb Is Nothing OrElse atb.Placement = ToolStripItemPlacement.Main OrElse atb.Width > Me.Width - 200 Then
             tmrScrollActiveTabToView.Stop()
             Me.Refresh()
+        ElseIf Not atb.Available Then
+            ScrollToPrevious()
         Else
             ScrollToNext()
         End If

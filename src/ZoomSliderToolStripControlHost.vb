@@ -231,7 +231,7 @@ Public Class ZoomSliderToolStripControlHost
             .Margin = New Padding(slidercenter, .Margin.Top, .Margin.Right, .Margin.Bottom)
         End With
 
-        Me.tssbtnZoom.Text = zf * 100 & "%"
+        Me.tssbtnZoom.Text = Math.Round(zf * 100) & "%"
 
         Dim ev As ZoomEventArgs
         ev = New ZoomEventArgs(zf)

@@ -97,7 +97,8 @@ Public Class xTextBox
         Dim ivalid As Integer
         If DoEarlyPosValid Then
             ivalid = InStr(sGoodKeys, e.KeyChar, CompareMethod.Text)
-            If ivalid = 0 Then e.Handled = True
+            ' Control keys such as Backspace are not in the list but stay allowed.
+            If ivalid = 0 AndAlso Not Char.IsControl(e.KeyChar) Then e.Handled = True
         End If
         ' This check can only set Handled, never clear it. A character found in both lists is
         ' rejected.
@@ -105,6 +106,7 @@ Public Class xTextBox
             ivalid = InStr(sBadKeys, e.KeyChar, CompareMethod.Text)
             If ivalid > 0 Then e.Handled = True
         End If
+        MyBase.OnKeyPress(e)
     End Sub
     Protected Overrides Sub OnValidating(ByVal e As CancelEventArgs)
         'trim the string
@@ -139,7 +141,8 @@ Public Class xTextBox
                 Me.ClearUndo()
             End If
             Me.SelectAll()
-            Me.Focus()
+            ' Focus must not change inside Validating, so it is set once this returns.
+            Me.BeginInvoke(New MethodInvoker(Sub() Me.Focus()))
         End If
     End Sub
     Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)

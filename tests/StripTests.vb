@@ -119,6 +119,17 @@ Public Class StripTests
             Assert.Equal("Green", header.Text)
             Assert.Equal({"Red", "Green"}, selected)
         End Using
+        ' A strip whose first item is no button has no header, so selecting only marks the item.
+        Dim noHeader As New DropDownToolStrip With {.Dock = DockStyle.None}
+        noHeader.Items.Add(New ToolStripLabel("Colour"))
+        Dim blue As New ToolStripButton("Blue")
+        noHeader.Items.Add(blue)
+        Using f = ShowInForm(noHeader)
+            Raise(noHeader, "ItemClicked", New ToolStripItemClickedEventArgs(blue))
+            Assert.True(blue.Checked AndAlso blue.Font.Bold)
+            noHeader.SelectItem(blue)
+            Assert.Equal("Colour", noHeader.Items(0).Text)
+        End Using
     End Sub
 
     <Fact>

@@ -107,8 +107,12 @@ Public Class TabStripTests
             ts.ActivateTab(0)
             ts.RemoveTab(ts.Items(0))
             Assert.Equal("Tab 2", ts.ActiveTab.Text)
+            ' Closing a tab left of the active one moves the active index with it.
+            ts.ActivateTab(1)
+            ts.RemoveTab(ts.Items(0))
+            Assert.Equal(0, ts.ActiveIndex)
             ts.RemoveTab(New ToolStripButton("stranger"))
-            Assert.Equal(5, log.Count)
+            Assert.Equal(7, log.Count)
         End Using
     End Sub
 
@@ -231,9 +235,9 @@ Public Class TabStripTests
     End Sub
 
     <Fact>
-    Sub TabToolStripOldScrollsTabsOnlyWhileTooNarrow()
-        Dim old As New TabToolStripOld With {.Dock = DockStyle.None, .AutoSize = False, .Width = 250, .ShowScrollPanel = False}
-        For i = 1 To 6
+    Sub TabToolStripOldScrollsTabsOnlyWhileTooNarrowAndBringsActiveTabIntoView()
+        Dim old As New TabToolStripOld With {.Dock = DockStyle.None, .AutoSize = False, .Width = 400, .ShowScrollPanel = False}
+        For i = 1 To 10
             old.AddNewTab("Tab " & i)
         Next
         Using f = ShowInForm(old)
@@ -248,6 +252,20 @@ Public Class TabStripTests
             Assert.Equal(hidden, HiddenCount())
             old.ScrollToPrevious()
             Assert.Equal(hidden - 1, HiddenCount())
+
+            ' Closing the first shown tab while active selects the hidden tab on its left.
+            Dim shown As ToolStripItem = old.Items.Cast(Of ToolStripItem).First(Function(t) t.Available AndAlso TypeOf t.Tag Is Integer)
+            old.SelectTab(shown)
+            old.RemoveTab(shown)
+            Dim active As ToolStripItem = old.ActiveTab
+            Dim waited As Stopwatch = Stopwatch.StartNew()
+            While active.Placement <> ToolStripItemPlacement.Main AndAlso waited.ElapsedMilliseconds < 3000
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            End While
+            Assert.True(active.Available)
+            Assert.Equal(ToolStripItemPlacement.Main, active.Placement)
+
             old.ScrollToBeginning()
             Assert.Equal(0, HiddenCount())
         End Using

@@ -20,7 +20,11 @@ Public Class TextTests
         tb.AllowWhiteSpace = False
         Assert.True(Refused(tb, " "c))
         tb.DoEarlyPosValid = True
-        Assert.Equal({True, False, False}, {Refused(tb, "@"c), Refused(tb, "Q"c), Refused(tb, "7"c)})
+        Assert.Equal({True, False, False, False}, {Refused(tb, "@"c), Refused(tb, "Q"c), Refused(tb, "7"c), Refused(tb, ChrW(8))})
+        Dim pressed As New List(Of Char)
+        AddHandler tb.KeyPress, Sub(s, e) pressed.Add(e.KeyChar)
+        Refused(tb, "Q"c)
+        Assert.Equal({"Q"c}, pressed)
     End Sub
 
     <Fact>
