@@ -185,7 +185,7 @@ Public Class NaviToolStripVer2
 
         Next
 
-        With CType(ActBtn, ToolStripButton)
+        With ActBtn
             .Checked = True
             If ActiveTabTextInBold = True Then
                 .Font = New Font(.Font, FontStyle.Bold)
@@ -268,7 +268,7 @@ Public Class NaviToolStripVer2
                                     ' Example: 104 / 240 * 80 is about 34.7, converted to 35. A
                                     ' DefInactiveTabsCumWidth of 0 makes the quotient non-finite
                                     ' and the conversion to Integer fails.
-                                    .Width = CType(CurrentInactiveTabsWidth / DefInactiveTabsCumWidth * DefTabWidths(Me.Items.IndexOf(CType(itm, ToolStripItem))), Integer)
+                                    .Width = CType(CurrentInactiveTabsWidth / DefInactiveTabsCumWidth * DefTabWidths(Me.Items.IndexOf(itm)), Integer)
                                     .TextAlign = Me.ShrunkTabTextAllignment
 
                                 End If
@@ -305,7 +305,7 @@ Public Class NaviToolStripVer2
                         ElseIf itm.Placement = ToolStripItemPlacement.Overflow Then
                             ' Only tabs can land here, since every other item is set to Never;
                             ' overflowed entries get a fixed 200 width and the active alignment.
-                            With CType(itm, ToolStripItem)
+                            With itm
                                 .AutoSize = False
                                 .Width = btnOverflowWidth
                                 .TextAlign = ActiveTabTextAllignment
@@ -323,19 +323,16 @@ Public Class NaviToolStripVer2
             ' With scaling off, tabs keep their natural size and OnLayoutCompleted decides which
             ' ones to hide.
             For Each itm As ToolStripItem In Me.Items
-                With CType(itm, ToolStripItem)
-                    If (TypeOf (itm) Is ToolStripButton) AndAlso IsNumeric(itm.Tag) Then
-                        With CType(itm, ToolStripButton)
-                            If (CType(.Tag, Integer) = 1 OrElse CType(.Tag, Integer) = 2) Then
-                                .Available = True 'Mark all tab buttons as available even though they may have overflowed
+                If (TypeOf (itm) Is ToolStripButton) AndAlso IsNumeric(itm.Tag) Then
+                    With CType(itm, ToolStripButton)
+                        If (CType(.Tag, Integer) = 1 OrElse CType(.Tag, Integer) = 2) Then
+                            .Available = True 'Mark all tab buttons as available even though they may have overflowed
 
-                            End If
+                        End If
 
-                        End With
+                    End With
 
-                    End If
-
-                End With
+                End If
 
             Next
 

@@ -214,7 +214,7 @@ Public Class TabToolStrip
             'fire
             RaiseEvent TabClosed(Me, New TabEventArgs(tab))
 
-            If CObj(Me.ActiveTab) Is CObj(tab) Then
+            If Me.ActiveTab Is tab Then
 
                 'Items.Count no longer holds the removed tab, so closing the very first tab (zbix=0)
                 'activates the tab that moved into its place, which raises its events as usual.
@@ -335,7 +335,7 @@ Public Class TabToolStrip
         For Each tsi As ToolStripItem In Me.Items
             If tsi.Selected Then
                 'close EditBox when another tab is clicked
-                If EditBox.Visible And CObj(tsi) IsNot CObj(Me.ActiveTab) Then
+                If EditBox.Visible And tsi IsNot Me.ActiveTab Then
                     Dim frm As Form = TryCast(Me.TopLevelControl, Form)
                     If frm IsNot Nothing Then frm.Validate()    'do this to trigger & update the Rename EditBox
                 End If
@@ -344,7 +344,7 @@ Public Class TabToolStrip
                 ' selected tab. It stays set when the pointer leaves from there, so only a tab closes.
                 If TabCloseBtnActive AndAlso Me.AllowTabClose AndAlso Not EditBox.Visible AndAlso IsNumeric(tsi.Tag) AndAlso CInt(tsi.Tag) > 0 AndAlso CInt(tsi.Tag) < 3 Then
                     RemoveTab(tsi)
-                ElseIf Not EditBox.Visible AndAlso Not CObj(tsi) Is CObj(Me.ActiveTab) AndAlso IsNumeric(tsi.Tag) AndAlso CInt(tsi.Tag) > 0 AndAlso CInt(tsi.Tag) < 3 Then 'only tags 1 and 2 are tabs, so block other toolbar buttons
+                ElseIf Not EditBox.Visible AndAlso tsi IsNot Me.ActiveTab AndAlso IsNumeric(tsi.Tag) AndAlso CInt(tsi.Tag) > 0 AndAlso CInt(tsi.Tag) < 3 Then 'only tags 1 and 2 are tabs, so block other toolbar buttons
 
                     'fire & give user option to halt
                     Dim TCEA As New TabCancelEventArgs(tsi)
@@ -364,7 +364,7 @@ Public Class TabToolStrip
 
     Private Sub ActivateTabItem(ByVal ActiveItem As ToolStripItem)
         For Each tsi As ToolStripItem In Me.Items
-            If CObj(tsi) IsNot CObj(ActiveItem) Then
+            If tsi IsNot ActiveItem Then
                 If TypeOf tsi Is ToolStripButton AndAlso IsNumeric(tsi.Tag) Then
                     Dim tsBtn As ToolStripButton = tsi
                     If CInt(tsBtn.Tag) = 1 OrElse CInt(tsBtn.Tag) = 2 Then
