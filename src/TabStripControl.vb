@@ -159,7 +159,7 @@ Partial Public Class TabStripControl
     Public Sub ScrollActiveTabToView()
         Dim atab As ToolStripItem = Me.Tabs.ActiveTab
         ' Exits when there is no active tab or a rename is in progress.
-        If (atab IsNot Nothing AndAlso Not (Me.Tabs.EditBox.Visible)) = False Then
+        If atab Is Nothing OrElse Me.Tabs.EditBox.Visible Then
             Exit Sub
         End If
 

@@ -436,11 +436,8 @@ Public Class TabToolStrip
                 If MouseMoveCounter > MouseDragSensitivity Then
                     Dim ZeroBasedIx As Integer = Me.Items.IndexOf(Me.ActiveTab)
                     Dim ActTabWid As Integer = Me.ActiveTab.Width
-                    Dim ActTabRect As Rectangle
-                    ActTabRect = Me.ActiveTab.Bounds
-                    Dim ActTabLeft As Integer = ActTabRect.Left
-                    ActTabRect = Me.ActiveTab.Bounds
-                    Dim ActTabRight As Integer = ActTabRect.Right
+                    Dim ActTabLeft As Integer = Me.ActiveTab.Bounds.Left
+                    Dim ActTabRight As Integer = Me.ActiveTab.Bounds.Right
                     Me.Cursor = Cursors.SizeWE  'fairly decent indc of moving
 
                     'check LEFTMOST or RIGHTMOST
@@ -474,10 +471,8 @@ Public Class TabToolStrip
         Dim CtBtnSz As New Size(14, 14)
         For Each tsi As ToolStripItem In Me.Items
             If tsi.Selected AndAlso TypeOf tsi Is ToolStripButton AndAlso IsNumeric(tsi.Tag) AndAlso (CInt(tsi.Tag) = 1 OrElse CInt(tsi.Tag) = 2) Then
-                Dim tsRect As Rectangle
-                tsRect = tsi.Bounds
                 ' Example: with Right = 300 the close glyph zone is 280 < X < 294, edges excluded.
-                Dim CtBtnAbsRI As Integer = tsRect.Right - 6
+                Dim CtBtnAbsRI As Integer = tsi.Bounds.Right - 6
                 Dim CtBtnAbsLE As Integer = CtBtnAbsRI - CtBtnSz.Width
                 If mea.X > CtBtnAbsLE AndAlso mea.X < CtBtnAbsRI Then
                     If Not TabCloseBtnActive Then
@@ -657,7 +652,6 @@ Public Class TabToolStrip
         Dim DefaultOffsetX As Integer = 6       '+/- on x axis
         Dim DefaultOffsetR As Integer = 4       'width relative to offset l/r sides
         Dim DefaultOffsetY As Integer = 4       '+/- on y axis
-        Dim TabBtnAbsTOP As Integer = Me.ActiveTab.Padding.Top   '+/-
         Dim ActiveTabRelBounds = Me.ActiveTab.Bounds    'relative to parent toolstrip
         Dim myLocation As Point = Me.Location   'relative to parent container, which also hosts the floating EditBox Textbox
         ' Strip Location plus tab bounds gives parent coordinates, matching the box's container.

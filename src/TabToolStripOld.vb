@@ -934,7 +934,6 @@ Public Class TabToolStripOld
 		Dim mg = 6 ' margin
 		Dim wo = 4 'width offset
 		Dim yo = 4 'y offset
-		Dim tp = Me.ActiveTab.Padding.Top
 		Dim r = Me.ActiveTab.Bounds
 		Dim l = Me.Location()
 		Me.EditBox.Bounds = New Rectangle(l.X + r.X + mg + Me.MyRenderer.TabSlope, l.Y + r.Y + yo, r.Width - mg - Me.MyRenderer.TabSlope - wo, r.Height)

@@ -30,9 +30,6 @@ Partial Public Class TabToolStripRenderer
 	Dim ActiveTabBoundsLeft As Integer, ActiveTabBoundsRight As Integer
 
 	Protected Overloads Overrides Sub OnRenderToolStripBackground(e As ToolStripRenderEventArgs)
-        Dim MyTopColor As Color = BackColorTop
-        Dim MyBottomColor As Color = BackColorBottom
-
 		Dim g As Graphics = e.Graphics
         ' Starts at the origin, whatever the affected area's location.
         Dim bounds As Rectangle = New Rectangle(Point.Empty, e.AffectedBounds.Size)
@@ -40,7 +37,7 @@ Partial Public Class TabToolStripRenderer
         ' for a 25-pixel strip the gradient covers rows 0 to 22.
         Dim gradTop As Rectangle = New Rectangle(0, 0, bounds.Width, bounds.Height - 2)
 
-        Using brush As New LinearGradientBrush(bounds, MyTopColor, MyBottomColor, LinearGradientMode.Vertical)
+        Using brush As New LinearGradientBrush(bounds, BackColorTop, BackColorBottom, LinearGradientMode.Vertical)
             g.FillRectangle(brush, gradTop)
         End Using
 

@@ -24,8 +24,6 @@ Partial Public Class TabToolStripRendererOld
 
     'draws the backcolor (= the background of the toolstrip)
     Protected Overrides Sub OnRenderToolStripBackground(ByVal e As ToolStripRenderEventArgs)
-        Dim BackColorTop As Color = Me.BackColorTop
-        Dim BackColorBottom As Color = Me.BackColorBottom
         Dim g As Graphics = e.Graphics
         ' Only the size of AffectedBounds is used, so drawing always starts at the strip's own
         ' origin.

@@ -206,15 +206,13 @@ Partial Public Class ToolStripBizRenderer
     End Sub
 
     Protected Overrides Sub OnRenderToolStripBackground(ByVal e As ToolStripRenderEventArgs)
-        Dim c1 As Color = BackColorTop
-        Dim c2 As Color = BackColorBottom
         ' This local hides the field g, so the field is not changed here.
         Dim g As Graphics = e.Graphics
         Dim r As Rectangle = New Rectangle(Point.Empty, e.AffectedBounds.Size)
         ' The fill stops 2 px short while the brush spans the full height; for 300x25 it fills
         ' 300x23, so the bottom colour is never fully reached.
         Dim r1 As Rectangle = New Rectangle(0, 0, r.Width, r.Height - 2)
-        Dim b = New LinearGradientBrush(r, c1, c2, LinearGradientMode.Vertical)
+        Dim b = New LinearGradientBrush(r, BackColorTop, BackColorBottom, LinearGradientMode.Vertical)
         Try
             g.FillRectangle(b, r1)
         Finally

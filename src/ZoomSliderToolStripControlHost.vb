@@ -88,9 +88,6 @@ Public Class ZoomSliderToolStripControlHost
     Private Sub InitializeSlider()
         tmrContinuousZoom.Interval = 280 'initialize to provide time for a single zoom before continuous zoom
 
-        With MyRenderer
-        End With
-
         'given the fact that the drop down is small I want to have a color
         'area between it and the sliders Split
         With tssbtnZoom
