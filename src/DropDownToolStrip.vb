@@ -30,9 +30,9 @@ Public Class DropDownToolStrip
     Public MyRenderer As New DropDownToolStripRenderer
     Private WithEvents tsbtnHeader As ToolStripButton
 
-    '/// <summary> Collapsed height of the section toolstrip. </summary>
+    '/// <summary> Collapsed height of the drop-down toolstrip. </summary>
     Private collapsedHeight As Integer
-    '/// <summary> Expanded height of the section toolstrip. </summary>
+    '/// <summary> Expanded height of the drop-down toolstrip. </summary>
     Private expandedHeight As Integer
     '/// <summary> YES if expanding, NO if collapsing. </summary>
     Private expandingYN As Boolean
@@ -186,7 +186,7 @@ Public Class DropDownToolStrip
         End If
     End Sub
 
-    Private Sub SectionToolStrip_LayoutCompleted(sender As Object, e As EventArgs) Handles Me.LayoutCompleted
+    Private Sub DropDownToolStrip_LayoutCompleted(sender As Object, e As EventArgs) Handles Me.LayoutCompleted
         If tsbtnHeader IsNot Nothing Then
             With tsbtnHeader
                 collapsedHeight = .Height + .Margin.Top + .Margin.Bottom + BorderOffsetBottom

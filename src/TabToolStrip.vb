@@ -613,10 +613,10 @@ Public Class TabToolStrip
             Me.AutoSizeYN = True
             ' AutoSize is turned off and the strip widened by 20 so it can grow while typing.
             ' EditBox_Validated restores AutoSize.
-            Dim esq As Integer = MyBase.Width, quel As Integer = MyBase.Height
+            Dim currWidth As Integer = MyBase.Width, currHeight As Integer = MyBase.Height
             MyBase.AutoSize = False
-            MyBase.Width = esq + 20
-            MyBase.Height = quel
+            MyBase.Width = currWidth + 20
+            MyBase.Height = currHeight
         Else
             Me.AutoSizeYN = False
         End If

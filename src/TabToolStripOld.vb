@@ -596,8 +596,8 @@ Public Class TabToolStripOld
 
         Dim sz As New Size(14, 14)
         Dim r As Rectangle
-        Dim Right1 As Integer
-        Dim Left1 As Integer
+        Dim CtBtnAbsRI As Integer
+        Dim CtBtnAbsLE As Integer
 
         Dim x As ToolStripItem
         For Each x In Me.Items
@@ -606,9 +606,9 @@ Public Class TabToolStripOld
                     r = x.Bounds
                     ' The close glyph's hot zone is 14 pixels wide and ends 6 pixels before the
                     ' tab's right edge. For Right = 200 the zone is x from 181 to 193.
-                    Right1 = r.Right - 6
-                    Left1 = Right1 - sz.Width
-                    If mea.X > Left1 AndAlso mea.X < Right1 Then
+                    CtBtnAbsRI = r.Right - 6
+                    CtBtnAbsLE = CtBtnAbsRI - sz.Width
+                    If mea.X > CtBtnAbsLE AndAlso mea.X < CtBtnAbsRI Then
                         ' The strip refreshes only when the hover state changes, not on every
                         ' move.
                         If Not TabCloseBtnActive Then

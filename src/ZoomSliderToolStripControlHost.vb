@@ -256,7 +256,7 @@ Public Class ZoomSliderToolStripControlHost
         tmrContinuousZoom.Stop()
     End Sub
 
-    Private Sub tmrScrollTabsLeftRight_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrContinuousZoom.Tick
+    Private Sub tmrContinuousZoom_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrContinuousZoom.Tick
         If ZoomInYN = True Then
             ZoomIn()
         Else

@@ -263,7 +263,7 @@ Public Class xTabControl
         End If
     End Sub
 
-    Private Sub tbRepID_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles xtbRepID.Validated
+    Private Sub xtbRepID_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles xtbRepID.Validated
         Dim pg As xTabPage = TryCast(SelectedTab, xTabPage)
         ' Description1 changes only here; until then only the tab Text shows the typed value.
         If pg IsNot Nothing Then pg.Description1 = xtbRepID.Text
