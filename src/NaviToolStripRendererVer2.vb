@@ -44,7 +44,7 @@ Partial Public Class NaviToolStripRendererVer2 : Inherits ToolStripProfessionalR
     ''' </summary>
     Private Sub RedrawTabOutline(ByVal ts As ToolStrip, ByVal g As Graphics)
         DrawTabOutline(ts, g, If(FullyTabbed, CType(ts.Items, IEnumerable), New ToolStripItem() {ActiveTab}), ActiveTab, 0, TabRounding,
-                       TabOutlinePen, TabOutlineEraserPen, Nothing, ActiveTabBoundsLeft, ActiveTabBoundsRight)
+                       TabOutlinePen, TabOutlineEraserPen, Nothing)
     End Sub
 
 End Class

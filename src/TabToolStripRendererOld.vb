@@ -59,7 +59,7 @@ Partial Public Class TabToolStripRendererOld
     ''' </summary>
     Private Sub RedrawTabOutline(ByVal ts As ToolStrip, ByVal g As Graphics)
         DrawTabOutline(ts, g, New ToolStripItem() {ActiveTab}, ActiveTab, TabSlope, TabRounding, TabOutlinePen, TabOutlineEraserPen,
-                       If(TabCloseBtnActive, ButtonSelOutlinePen, TabOutlinePen), ActiveTabBoundsLeft, ActiveTabBoundsRight)
+                       If(TabCloseBtnActive, ButtonSelOutlinePen, TabOutlinePen))
     End Sub
 
 End Class

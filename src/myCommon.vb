@@ -13,20 +13,17 @@ Public Module myCommon
     ''' active tab so that the tab opens downward, and the outline of each tab given that is shown,
     ''' its left side sloped over slope pixels and its top corners cut by rounding pixels. closePen,
     ''' where given, draws the active tab's close glyph. A tab is a ToolStripButton tagged 1 or 2.
-    ''' The active tab's edges are left in activeLeft and activeRight, both 0 while it is not shown.
     ''' </summary>
     Friend Sub DrawTabOutline(ByVal ts As ToolStrip, ByVal g As Graphics, ByVal tabs As IEnumerable, ByVal activeTab As ToolStripItem,
                               ByVal slope As Integer, ByVal rounding As Integer, ByVal outlinePen As Pen, ByVal eraserPen As Pen,
-                              ByVal closePen As Pen, ByRef activeLeft As Integer, ByRef activeRight As Integer)
+                              ByVal closePen As Pen)
         Dim bottom As Integer = ts.Height - 1
-        activeLeft = 0 : activeRight = 0
         g.DrawLine(outlinePen, 0, bottom, ts.Width - 1, bottom)
         For Each tab As ToolStripItem In tabs
             If TypeOf tab Is ToolStripButton AndAlso IsNumeric(tab.Tag) AndAlso (CInt(tab.Tag) = 1 OrElse CInt(tab.Tag) = 2) AndAlso
                ts.Items.Contains(tab) AndAlso tab.Visible AndAlso tab.Placement = ToolStripItemPlacement.Main Then
                 Dim r As Rectangle = tab.Bounds
                 If tab Is activeTab Then
-                    activeLeft = r.Left : activeRight = r.Right
                     g.DrawLine(eraserPen, r.Left + 1, bottom, r.Right - 2, bottom)
                     If closePen IsNot Nothing Then
                         ' A small X centred in the 14x14 zone that ends 6 px inside the right edge,
